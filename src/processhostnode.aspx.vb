@@ -4,7 +4,7 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports Passwordstate
 
-Partial Class navigation_processhostnode
+Partial Public Class navigation_processhostnode
     Inherits System.Web.UI.Page
 
     Protected WithEvents SourceNodeValue As TextBox

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" ViewStateEncryptionMode="Always" CodeFile="processhostnode.aspx.vb" Inherits="navigation_processhostnode" %>
+<%@ Page Language="vb" AutoEventWireup="false" ViewStateEncryptionMode="Always" CodeBehind="processhostnode.aspx.vb" Inherits="navigation_processhostnode" %>
 
 <!DOCTYPE html>
 
