@@ -28,7 +28,7 @@ Namespace Passwordstate
         End Sub
 
         'the hosts that sit directly in the folder leave it; folders inside it stay
-        Public Shared Sub RemoteAllHostsFromFolder(ByVal folder As String)
+        Public Shared Sub RemoveAllHostsFromFolder(ByVal folder As String)
             Common.Execute("DELETE FROM HostsTreeViewState WHERE ParentHostID = @p0 AND IsFolder = 0", folder)
         End Sub
 

@@ -85,7 +85,7 @@ Partial Public Class navigation_processhostnode
 
         If Session("PassiveNode") = False Then
 
-            Host.RemoteAllHostsFromFolder(SourceNodeValue.Text)
+            Host.RemoveAllHostsFromFolder(SourceNodeValue.Text)
 
         End If
 
